@@ -1,4 +1,3 @@
-
 ' Writes a small DLL whose FileVersionInfo reads back the given version.
 Module Versionen
     Function MitVersion(ordner As String, name As String, version As String) As String
@@ -30,7 +29,7 @@ Public Class VersionspruefungTests
     <InlineData("2.3.3.9", 1)>
     <InlineData("2.3.4.6", 2)>
     <InlineData("2.3.4.4", 1)>
-    Public Sub VersionscheckmvVergleichtTeilFuerTeil(gelistet As String, erwartet As Integer)
+    Public Sub BeideVergleichenTeilFuerTeil(gelistet As String, erwartet As Integer)
         Dim ordner = NeuerOrdner()
         Dim datei = MitVersion(ordner, "MSCOMCTL.OCX", "2.3.4.5")
         Assert.Equal(erwartet, versionscheckmv(gelistet, "6/24/98 12:00:00 AM", datei))
