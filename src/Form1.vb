@@ -151,7 +151,7 @@ Public Class Form1
                 itxt = txt
                 schreibe()
             End If
-            txt = LineInput(i)
+            If EOF(i) Then txt = "" Else txt = LineInput(i)
         Loop Until Mid(txt, 1, 4) <> "File"
         PrintLine(j, "")
         PrintLine(j, ";(c) by Hans Muster (www.muster.example)")

@@ -1,14 +1,20 @@
 ' Jobs 1 and 2: the program, run as its own process in a package folder, rewrites Setup.lst and starts setup.exe.
 Public Class ProgrammTests
     <Theory>
-    <InlineData(True)>
-    <InlineData(False)>
-    Public Sub SchreibtNeueListeUndStartetSetup(mitSyswow64 As Boolean)
+    <InlineData(True, True)>
+    <InlineData(False, True)>
+    <InlineData(False, False)>
+    Public Sub SchreibtNeueListeUndStartetSetup(mitSyswow64 As Boolean, leerzeileAmEnde As Boolean)
         Dim hier = AppDomain.CurrentDomain.BaseDirectory
         Dim paket = NeuerOrdner()
         For Each datei In {"Geburtstagesetup.exe", "setup.exe", "Setup.lst"}
             System.IO.File.Copy(System.IO.Path.Combine(hier, datei), System.IO.Path.Combine(paket, datei))
         Next
+        Dim original = System.IO.File.ReadAllLines(System.IO.Path.Combine(hier, "Setup.lst"))
+        If Not leerzeileAmEnde Then   ' the list ends right after its last File line
+            original = original.Take(Array.FindLastIndex(original, Function(z) z <> "") + 1).ToArray()
+            System.IO.File.WriteAllText(System.IO.Path.Combine(paket, "Setup.lst"), String.Join(vbCrLf, original))
+        End If
         System.IO.File.WriteAllText(System.IO.Path.Combine(paket, "SETUP.LST.org"), "alt")
         Dim windir = System.IO.Path.Combine(paket, "Windows")
         Dim system32 = System.IO.Path.Combine(windir, "system32")
@@ -32,7 +38,6 @@ Public Class ProgrammTests
             p.WaitForExit()
         End Using
 
-        Dim original = System.IO.File.ReadAllLines(System.IO.Path.Combine(hier, "Setup.lst"))
         Assert.Equal(original, System.IO.File.ReadAllLines(System.IO.Path.Combine(paket, "SETUP.LST.org")))
         Dim kopf = Array.IndexOf(original, "[Setup1 Files]")
         Dim erwartet As New List(Of String)(original.Take(kopf + 1))
