@@ -114,20 +114,19 @@ Public Class Form1
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Hide()
         pos = 1
-        Dim h As String
-        h = System.Windows.Forms.Application.StartupPath
-        h = h & IIf(Strings.Right(h, 1) <> "\", "\", "")
+        apppfad = System.Windows.Forms.Application.StartupPath
+        apppfad = apppfad & IIf(Strings.Right(apppfad, 1) <> "\", "\", "")
 
         Dim setuplstorg As String
-        setuplstorg = h & "SETUP.LST.org"
+        setuplstorg = apppfad & "SETUP.LST.org"
         ' Rename fails if the target exists, so an old copy is deleted first.
         If System.IO.File.Exists(setuplstorg) Then Kill(setuplstorg)
 
 
-        Rename(h & "Setup.lst", setuplstorg)
+        Rename(apppfad & "Setup.lst", setuplstorg)
         '    Datei öffnen um neues Setup.lst zu schreiben
         j = FreeFile()
-        FileOpen(j, h & "SETUP.LST", OpenMode.Output)
+        FileOpen(j, apppfad & "SETUP.LST", OpenMode.Output)
         i = FreeFile()
         FileOpen(i, setuplstorg, OpenMode.Input)
         Dim txt As String
@@ -158,7 +157,7 @@ Public Class Form1
         ' Both files are closed before setup.exe starts, so it reads the complete new list.
         FileClose(i)
         FileClose(j)
-        Shell(h & "setup.exe", 1)
+        Shell(apppfad & "setup.exe", 1)
         End
     End Sub
     Sub schreibe()
