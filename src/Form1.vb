@@ -157,7 +157,7 @@ Public Class Form1
         ' Both files are closed before setup.exe starts, so it reads the complete new list.
         FileClose(i)
         FileClose(j)
-        Shell(apppfad & "setup.exe", 1)
+        Shell(apppfad & "setup.exe", AppWinStyle.NormalFocus)
         End
     End Sub
     Sub schreibe()
